@@ -89,6 +89,8 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
         SaveReg(BUActionKR, RegBA, Value)
+        BUActionKR.Close()
+        RegBA.Close()
     End Function
     ''' <summary>
     ''' Reverse of BackupHoldButtonAction: copies the saved value from the backup subkey back into
@@ -98,6 +100,8 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
         SaveReg(RegBA, BUActionKR, Value)
+        BUActionKR.Close()
+        RegBA.Close()
     End Function
 
     Private Function ToggleButtonDelay(ByVal RegKey As Win32.RegistryKey) As String

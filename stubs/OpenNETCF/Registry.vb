@@ -41,6 +41,9 @@ Namespace Win32
         Public Sub SetValue(ByVal name As String, ByVal value As Object)
             Key.SetValue(name, value)
         End Sub
+        Public Sub Close()
+            Key.Close()
+        End Sub
     End Class
 
 End Namespace
