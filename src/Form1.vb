@@ -83,12 +83,12 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
     End Sub
     ''' <summary>
     ''' Copies one value of Shell\Keys\&lt;SubKeyName&gt; into the backup subkey of the same name.
-    ''' An empty Value name means the key's default value.
+    ''' An empty ValueName means the key's default value.
     ''' </summary>
-    Private Function BackupHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal Value As String) As String
+    Private Function BackupHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String) As String
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
-        SaveReg(BUActionKR, RegBA, Value)
+        SaveReg(BUActionKR, RegBA, ValueName)
         BUActionKR.Close()
         RegBA.Close()
     End Function
@@ -96,10 +96,10 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
     ''' Reverse of BackupHoldButtonAction: copies the saved value from the backup subkey back into
     ''' Shell\Keys.
     ''' </summary>
-    Private Function RestoreHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal Value As String) As String
+    Private Function RestoreHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String) As String
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
-        SaveReg(RegBA, BUActionKR, Value)
+        SaveReg(RegBA, BUActionKR, ValueName)
         BUActionKR.Close()
         RegBA.Close()
     End Function
@@ -167,8 +167,8 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
     ''' Copies the named value from RegToSave (source) to RegTarget (destination). Argument order
     ''' alone decides the direction of the copy.
     ''' </summary>
-    Private Sub SaveReg(ByVal RegToSave As RegistryKey, ByVal RegTarget As RegistryKey, ByVal Value As String)
-        RegTarget.SetValue(Value, RegToSave.GetValue(Value))
+    Private Sub SaveReg(ByVal RegToSave As RegistryKey, ByVal RegTarget As RegistryKey, ByVal ValueName As String)
+        RegTarget.SetValue(ValueName, RegToSave.GetValue(ValueName))
     End Sub
 
     ''' <summary>
