@@ -175,11 +175,9 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
     ''' Button2 makes "No" the default, so a stray Enter does not reset the device.
     ''' </summary>
     Private Sub SoftReset()
-        Dim iPros As Integer
-        iPros = MessageBox.Show("Soft Reset PocketPC now?", "Confirm Reset", _
+        If MessageBox.Show("Soft Reset PocketPC now?", "Confirm Reset", _
             MessageBoxButtons.YesNo, _
-            MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
-        If iPros = DialogResult.Yes Then
+            MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
             LBAHelper.Oop.ResetPocketPC()
         End If
     End Sub
@@ -259,10 +257,10 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
                 Application.Exit()
 
             Case "-togglereset"
-                Dim ToggleResult2 As String = ToggleButtonDelay(RegKeyHold)
+                Dim ToggleResult As String = ToggleButtonDelay(RegKeyHold)
                 Dim Regkeyaction As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE").OpenSubKey("Microsoft").OpenSubKey("Shell").OpenSubKey("Keys", True)
-                If ToggleResult2 = "TurnedOff" Then RemoveHoldButtons(Regkeyaction)
-                If ToggleResult2 = "TurnedOn" Then RestoreHoldButtons(Regkeyaction)
+                If ToggleResult = "TurnedOff" Then RemoveHoldButtons(Regkeyaction)
+                If ToggleResult = "TurnedOn" Then RestoreHoldButtons(Regkeyaction)
                 ' Resets at once, without the confirmation that the Soft Reset button asks for.
                 LBAHelper.Oop.ResetPocketPC()
 
