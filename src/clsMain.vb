@@ -4,15 +4,15 @@ Public Class clsMain
     ''' Only the first argument is used. With none, an empty string is passed.
     ''' </summary>
     Shared Sub Main(ByVal args As String())
-        Dim strTemp As String
+        Dim arg As String
         If args.Length > 0 Then
-            strTemp = args(0)
+            arg = args(0)
         Else
-            strTemp = ""
+            arg = ""
         End If
 
         Dim f1 As New Form1
-        f1.GetArgs(strTemp)
+        f1.GetArgs(arg)
         f1.Show()
         Application.Run(f1)
     End Sub
