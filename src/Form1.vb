@@ -85,24 +85,24 @@ Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey("Platform", True).O
     ''' Copies one value of Shell\Keys\&lt;SubKeyName&gt; into the backup subkey of the same name.
     ''' An empty ValueName means the key's default value.
     ''' </summary>
-    Private Function BackupHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String) As String
+    Private Sub BackupHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String)
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
         SaveReg(BUActionKR, RegBA, ValueName)
         BUActionKR.Close()
         RegBA.Close()
-    End Function
+    End Sub
     ''' <summary>
     ''' Reverse of BackupHoldButtonAction: copies the saved value from the backup subkey back into
     ''' Shell\Keys.
     ''' </summary>
-    Private Function RestoreHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String) As String
+    Private Sub RestoreHoldButtonAction(ByVal KeyReg As Win32.RegistryKey, ByVal SubKeyName As String, ByVal ValueName As String)
         Dim BUActionKR As RegistryKey = KeyReg.OpenSubKey(SubKeyName, True)
         Dim RegBA As Win32.RegistryKey = Win32.Registry.CurrentUser.OpenSubKey("Software", True).CreateSubKey("LorvoZo").CreateSubKey("LooxButts").CreateSubKey(SubKeyName)
         SaveReg(RegBA, BUActionKR, ValueName)
         BUActionKR.Close()
         RegBA.Close()
-    End Function
+    End Sub
 
     Private Function ToggleButtonDelay(ByVal RegKey As Win32.RegistryKey) As String
         ' State comes from the "Delays" flag, not from the live LongPress values. A missing flag
