@@ -4,10 +4,10 @@ Imports LooxButtonApp
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' One test a job of shared/JOBS.md, each through the form's own buttons or GetArgs, on device values
-''' that the constructor seeds anew through the registry API before every test.
+''' Each of the program's tasks, through the form's own buttons or the program's arguments, on device
+''' values that the constructor seeds anew through the registry API before every test.
 ''' </summary>
-Public Class JobTests
+Public Class ProgramTests
     Implements IDisposable
 
     Private Shared ReadOnly ButtonKeys As String() = {"40C7", "40C8", "40C9", "40CA", "40CB", "40CC"}
@@ -111,7 +111,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Job1_ShowsStateReadFromDelays()
+    Public Sub ShowsStateReadFromDelays()
         For Each stored As String In {Nothing, "On", "Off"}
             If stored IsNot Nothing Then Backup().SetValue("Delays", stored)
             Using shown As New Form1
@@ -122,7 +122,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_TurnOffBacksUpThenBlanks_AndRefusesWhenAlreadyOff()
+    Public Sub TurnOffBacksUpThenBlanks_AndRefusesWhenAlreadyOff()
         Form.Show()
         Dim shown As List(Of String) = Answer("OK")
         Click("Turn Button Hold *OFF*")
@@ -138,7 +138,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_TurnOnRestores_AndRefusesWhenAlreadyOn()
+    Public Sub TurnOnRestores_AndRefusesWhenAlreadyOn()
         Form.Show()
         Dim shown As List(Of String) = Answer("OK")
         Click("Turn Button Hold *ON*")
@@ -154,7 +154,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_ToggleFlipsAndTwiceBringsAllBack()
+    Public Sub ToggleFlipsAndTwiceBringsAllBack()
         Form.Show()
         Answer("OK")
         Click("Toggle Button Hold Functionality")
@@ -166,7 +166,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_SoftResetAsksAndResetsOnlyOnYes()
+    Public Sub SoftResetAsksAndResetsOnlyOnYes()
         Form.Show()
         Dim shown As List(Of String) = Answer("No")
         Click("Soft Reset")
@@ -179,7 +179,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_AboutShowsWhatItDoesThenCredits()
+    Public Sub AboutShowsWhatItDoesThenCredits()
         Form.Show()
         Dim shown As List(Of String) = Answer("OK")
         Click("About")
@@ -189,7 +189,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_ExitEndsTheForm()
+    Public Sub ExitEndsTheForm()
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub() Click("Exit")
         Timers.Add(t)
@@ -199,7 +199,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ToggleArgumentFlipsSaysSoAndEnds()
+    Public Sub ToggleArgumentFlipsSaysSoAndEnds()
         Dim shown As List(Of String) = Answer("OK")
         clsMain.Main({"-toggle"}) ' returns only once the program has ended
         Assert.Equal(Blanked(), Live())
@@ -208,7 +208,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job9_ToggleResetArgumentFlipsAndResetsWithoutAsking()
+    Public Sub ToggleResetArgumentFlipsAndResetsWithoutAsking()
         Dim shown As List(Of String) = Answer("OK")
         Form.GetArgs("-togglereset")
         Assert.Equal(Blanked(), Live())
